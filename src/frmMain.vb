@@ -235,6 +235,7 @@ Public Class frmMain
             End If
         End If
 
+        MinLimit = minimumSpeedLimit()
         If txtSpeedLimitOne.Text >= MinLimit Then
             SendDataToolStripMenuItem.Enabled = True
         End If
@@ -350,7 +351,9 @@ Public Class frmMain
             ToolStripProgressBar.Visible = False
             SerialPort.Close()
         Else
-            ReadData = SerialPort.ReadExisting
+            ' Mono's ReadExisting waits for data when none is buffered, so it is only called when
+            ' some is.
+            If SerialPort.BytesToRead > 0 Then ReadData = SerialPort.ReadExisting
 
             If ReadData = "lppp" Then
                 strRX = SerialPort.BaudRate
@@ -358,6 +361,7 @@ Public Class frmMain
                 ' getDefaultSettings use it.
                 RegKey.SetValue("Settings", strRX)
                 TimerRX.Enabled = False
+                EnableCounter = 0
                 SerialPort.WriteLine("RX")
                 ToolStripProgressBar.Value = 66
                 TimerRXTX.Enabled = True
@@ -378,7 +382,7 @@ Public Class frmMain
     ''' <summary>
     ''' Automatic mode lists WMI devices whose name contains "COM" and selects the last one
     ''' containing "USB"; only that match enables Connect. Manual mode lists GetPortNames and
-    ''' preselects the stored "COM" value.
+    ''' preselects the stored "Com" value.
     ''' </summary>
     Sub getComPorts()
         Dim x As Integer
@@ -454,7 +458,7 @@ Public Class frmMain
                 stringValue = sp
                 ComPortToolStripComboBox.Items.Add(stringValue)
             Next
-            ComPortToolStripComboBox.SelectedItem = RegKey.GetValue("COM")
+            ComPortToolStripComboBox.SelectedItem = RegKey.GetValue("Com")
             If ComPortToolStripComboBox.Items.Count > 0 AndAlso ComPortToolStripComboBox.SelectedItem = ("") Then
                 ComPortToolStripComboBox.SelectedIndex = 0
             End If
@@ -492,8 +496,6 @@ Public Class frmMain
             RegKey.CreateSubKey("ECSLII")
             RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\LP\ECSLII", True)
             RegKey.SetValue("Company", "Nordvik · Halberg A/S")
-            ' Registry value names are case-insensitive, so "Com" here and "COM" in getComPorts
-            ' are the same value.
             RegKey.SetValue("Com", "COM1")
             RegKey.SetValue("AutComDect", "1")
             RegKey.SetValue("Settings", "9600")
@@ -795,8 +797,7 @@ Public Class frmMain
     ''' is never flagged.
     ''' </summary>
     Sub CheckLimitOnExit(sender)
-        Dim CalcString As String = ""
-        Dim Interval, ActualMinimumSpeed As Integer
+        Dim Interval As Integer
         Dim strStatus1, strStatus2 As String
 
         strStatus1 = ""
@@ -806,11 +807,7 @@ Public Class frmMain
             Exit Sub
         End If
 
-        CalcString = DataRecivedLPSString(1).ToString("x2") & DataRecivedLPSString(0).ToString("x2")
-        ' With word 10000, 65535 / 10000 = 6.55, which the Integer assignment rounds to 7.
-        ' Interval = Int(50 / 7) + 3 = 10.
-        ActualMinimumSpeed = 65535 / CInt("&H" & CalcString)
-        Interval = Int(50 / ActualMinimumSpeed) + 3
+        Interval = minimumSpeedLimit()
 
 
         sysLanguage = Thread.CurrentThread.CurrentUICulture.Name
@@ -847,6 +844,20 @@ Public Class frmMain
 
 
     ''' <summary>
+    ''' The lowest limit the unit takes, from the word in bytes 1 and 0.
+    ''' </summary>
+    Function minimumSpeedLimit() As Integer
+        Dim CalcString As String = ""
+        Dim ActualMinimumSpeed As Integer
+
+        CalcString = DataRecivedLPSString(1).ToString("x2") & DataRecivedLPSString(0).ToString("x2")
+        ' With word 10000, 65535 / 10000 = 6.55, which the Integer assignment rounds to 7.
+        ' The minimum is Int(50 / 7) + 3 = 10.
+        ActualMinimumSpeed = 65535 / CInt("&H" & CalcString)
+        minimumSpeedLimit = Int(50 / ActualMinimumSpeed) + 3
+    End Function
+
+    ''' <summary>
     ''' Collects distinct ErrorProvider messages from controls directly inside a GroupBox; a message
     ''' already in the list is not added again.
     ''' </summary>
@@ -860,7 +871,9 @@ Public Class frmMain
         'Validate all controls in usercontrol groupbox.
         For Each c In Me.Controls
             If TypeOf c Is GroupBox Then
-                For Each uc In c.Controls
+                ' A copy: Mono's ErrorProvider adds a control to the group on a control's first
+                ' GetError, which would otherwise extend this loop without end.
+                For Each uc In New ArrayList(c.Controls)
                     If ErrorProvider1.GetError(uc).Length > 0 Then
                         If Not strErrorList.Contains(ErrorProvider1.GetError(uc)) Then strErrorList &= ErrorProvider1.GetError(uc) & vbLf & vbCr
                     End If
