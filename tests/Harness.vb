@@ -60,6 +60,12 @@ Module Harness
         Return form
     End Function
 
+    ''' <summary>Clicks Connect and waits until the read has ended.</summary>
+    Function Connect(form As frmMain) As Boolean
+        form.ConnectToolStripMenuItem.PerformClick()
+        Return WaitFor(Function() Not form.ToolStripProgressBar.Visible, 8)
+    End Function
+
     Function Block(word As Integer, limitOne As Integer, limitTwo As Integer) As Byte()
         Dim data(124) As Byte
         data(0) = word And &HFF : data(1) = word >> 8

@@ -1,10 +1,5 @@
 Public Class ReadTests
 
-    Private Shared Function Connect(form As frmMain) As Boolean
-        form.ConnectToolStripMenuItem.PerformClick()
-        Return WaitFor(Function() Not form.ToolStripProgressBar.Visible, 8)
-    End Function
-
     <Fact>
     Sub ConnectShowsTheUnitsValues()
         FreshRegistry()
@@ -26,9 +21,12 @@ Public Class ReadTests
             Assert.True(form.chkActivateTwo.Checked)
             Assert.True(form.SendDataToolStripMenuItem.Enabled)
             Assert.Equal("9600", Setting("Settings"))
-            Assert.Empty(Messages)
             form.chkActivateForm.Checked = True
             Assert.True(form.txtSpeedLimitTwo.Enabled)
+            For connection = 3 To 5
+                Assert.True(Connect(form))
+            Next
+            Assert.Empty(Messages)
 
             form.chkUnits.Checked = True
             Assert.Equal("62", form.txtSpeedLimitOne.Text)
