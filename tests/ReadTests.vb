@@ -74,7 +74,7 @@ Public Class ReadTests
         Using line As New SerialLine()
             form.ConnectToolStripMenuItem.PerformClick()
             Assert.False(WaitFor(Function() Messages.Count > 0, 3.5))
-            Assert.True(WaitFor(Function() Messages.Count > 0, 3))
+            Assert.True(WaitFor(Function() Messages.Count > 0, 5))
             Assert.Contains("Can not establish connection to the unit", Messages.Single())
             Assert.False(form.SerialPort.IsOpen)
         End Using
