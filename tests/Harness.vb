@@ -78,14 +78,18 @@ Module Harness
         Return data
     End Function
 
+    Sub WriteHex(file As String, data As Byte())
+        IO.File.WriteAllText(file, String.Join(" ", data.Select(Function(b) b.ToString("X2"))))
+    End Sub
+
     Function ReadHex(file As String) As Byte()
         Return IO.File.ReadAllText(file).Split({" "c, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(pair) Convert.ToByte(pair, 16)).ToArray()
     End Function
 End Module
 
 ''' <summary>
-''' A serial line at /dev/ttyUSB0: the stand-in unit answering from a data file, or with Silent a
-''' line that nothing answers.
+''' A serial line at /dev/ttyUSB0: the stand-in unit answering from a data file, or, made without
+''' data, a line that nothing answers.
 ''' </summary>
 Class SerialLine
     Implements IDisposable
@@ -94,7 +98,7 @@ Class SerialLine
     Private ReadOnly socat As Process
 
     Sub New(data As Byte())
-        IO.File.WriteAllText(DataFile, String.Join(" ", data.Select(Function(b) b.ToString("X2"))))
+        WriteHex(DataFile, data)
         socat = Process.Start("bash", IO.Path.Combine(Root, "stubs/unit.sh") & " " & DataFile)
         WaitFor(Function() IO.File.Exists("/dev/ttyUSB0"), 60)
     End Sub

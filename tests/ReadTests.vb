@@ -10,7 +10,7 @@ Public Class ReadTests
             Assert.Equal("8", form.txtSpeedLimitOne.Text)
             Assert.False(form.SendDataToolStripMenuItem.Enabled)
 
-            IO.File.WriteAllText(line.DataFile, String.Join(" ", Block(&H2710, 100, 80).Select(Function(b) b.ToString("X2"))))
+            WriteHex(line.DataFile, Block(&H2710, 100, 80))
             Assert.True(Connect(form))
             Assert.Equal("74660", form.lblPartnumberResult.Text)
             Assert.Equal("5", form.lblUnitIDResult.Text)
