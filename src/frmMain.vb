@@ -123,7 +123,17 @@ Public Class frmMain
             End If
         End If
 
-        SerialPort.Open()
+        Try
+            SerialPort.Open()
+        Catch ex As Exception
+            Dim strCulture As String = Thread.CurrentThread.CurrentUICulture.Name
+            If strCulture = "da-DK" Or strCulture = "da" Then
+                MsgBox("Kan ikke åbne comport", MsgBoxStyle.Critical, "Fejl")
+            Else
+                MsgBox("Cannot open comport", MsgBoxStyle.Critical, "Error")
+            End If
+            Exit Sub
+        End Try
         SerialPort.Write(DataRecivedLPSString, 0, DataRecivedLPSString.Length)
         ' The port is closed by TimerClose only once BytesToWrite is 0, so bytes still in the
         ' output buffer are not cut off.

@@ -67,6 +67,11 @@ Public Class EditAndSendTests
             Assert.Equal("90", form.txtSpeedLimitOne.Text)
             Assert.False(form.chkActivateTwo.Checked)
             Assert.Empty(Messages)
+
+            line.Dispose()
+            form.SendDataToolStripMenuItem.PerformClick()
+            Assert.True(WaitFor(Function() Messages.Count > 0, 1))
+            Assert.Contains("Cannot open comport", Messages.Single())
             form.Close()
         End Using
     End Sub
