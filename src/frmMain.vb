@@ -861,6 +861,8 @@ Public Class frmMain
         Dim ActualMinimumSpeed As Integer
 
         CalcString = DataRecivedLPSString(1).ToString("x2") & DataRecivedLPSString(0).ToString("x2")
+        ' A zero word, as before any read, gives 0 instead of dividing by zero.
+        If CalcString = "0000" Then Exit Function
         ' With word 10000, 65535 / 10000 = 6.55, which the Integer assignment rounds to 7.
         ' The minimum is Int(50 / 7) + 3 = 10.
         ActualMinimumSpeed = 65535 / CInt("&H" & CalcString)

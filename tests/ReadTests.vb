@@ -10,6 +10,10 @@ Public Class ReadTests
             Assert.Equal("8", form.txtSpeedLimitOne.Text)
             Assert.False(form.SendDataToolStripMenuItem.Enabled)
 
+            WriteHex(line.DataFile, New Byte(124) {})
+            Assert.True(Connect(form))
+            Assert.Equal("0", form.lblMinSpeedLimit.Text)
+
             WriteHex(line.DataFile, Block(&H2710, 100, 80))
             Assert.True(Connect(form))
             Assert.Equal("74660", form.lblPartnumberResult.Text)
