@@ -284,7 +284,7 @@ Public Class frmMain
         If AutomaticComPortDetectionToolStripMenuItem.CheckState = CheckState.Checked Then
             Dim match As Match
             ' When several parenthesised parts exist, the last one wins.
-            For Each match In Regex.Matches(ComDetect, "\((.*?)\)")
+            For Each match In Regex.Matches(If(ComDetect, ""), "\((.*?)\)")
                 ' Retreive only inside of brackets by Groups(1).
                 ComPort = match.Groups(1).Value
             Next
@@ -571,7 +571,7 @@ Public Class frmMain
         strComPort = ComPortToolStripComboBox.SelectedItem
         RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\LP\ECSLII", True)
 
-        RegKey.SetValue("Com", strComPort)
+        If strComPort IsNot Nothing Then RegKey.SetValue("Com", strComPort)
     End Sub
 
     ''' <summary>
