@@ -16,8 +16,7 @@ Public Class frmMain
     Dim EnableCounter As Byte
     Dim MinLimit As Integer
     ''' <summary>
-    ''' Culture name set at load; SendData and CheckLimitOnExit overwrite it with the current UI
-    ''' culture.
+    ''' Culture name set at load, which the System menu item restores.
     ''' </summary>
     Dim sysLanguage
     ''' <summary>
@@ -579,8 +578,8 @@ Public Class frmMain
     ''' </summary>
     Private Sub SendDataToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles SendDataToolStripMenuItem.Click
         Dim strTitel As String = ""
-        sysLanguage = Thread.CurrentThread.CurrentUICulture.Name
-        If sysLanguage = "da-DK" Then
+        Dim strCulture As String = Thread.CurrentThread.CurrentUICulture.Name
+        If strCulture = "da-DK" Then
             strTitel = "Ret venligst følgende fejl"
         Else
             strTitel = "Please correct input error(s)"
@@ -808,7 +807,7 @@ Public Class frmMain
     ''' </summary>
     Sub CheckLimitOnExit(sender)
         Dim Interval As Integer
-        Dim strStatus1, strStatus2 As String
+        Dim strStatus1, strStatus2, strCulture As String
 
         strStatus1 = ""
         strStatus2 = ""
@@ -820,14 +819,14 @@ Public Class frmMain
         Interval = minimumSpeedLimit()
 
 
-        sysLanguage = Thread.CurrentThread.CurrentUICulture.Name
-        If sysLanguage = "da-DK" Then
+        strCulture = Thread.CurrentThread.CurrentUICulture.Name
+        If strCulture = "da-DK" Then
             strStatus1 = "Den indtastede værdi er for lille"
         Else
             strStatus1 = "The entered value er is too low"
         End If
 
-        If sysLanguage = "da-DK" Then
+        If strCulture = "da-DK" Then
             strStatus2 = "Den indtastede værdi er for stor"
         Else
             strStatus2 = "The entered value er is too high"
