@@ -376,6 +376,7 @@ Public Class frmMain
                 TimerRXTX.Enabled = True
             End If
         End If
+        RegKey.Close()
     End Sub
 
     ''' <summary>
