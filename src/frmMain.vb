@@ -677,6 +677,8 @@ Public Class frmMain
             chkPCBVersion.Checked = False
         End If
 
+        chkUnits.Checked = (RegKey.GetValue("Units", "Metric") = "Imperial")
+
         RegKey.Close()
     End Sub
 
