@@ -642,6 +642,10 @@ Public Class frmMain
             .CurrentUICulture = New CultureInfo(lang)
             .CurrentCulture = New CultureInfo(lang)
         End With
+        For Each c As Control In New ArrayList(Me.Controls)
+            c.Dispose()
+        Next
+        components.Dispose()
         Me.Controls.Clear()
         InitializeComponent()
         setLanguageCheck()
