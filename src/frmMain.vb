@@ -12,7 +12,7 @@ Public Class frmMain
     ''' Working copy of the unit's data block. rxSub fills it, validation and txSub edit it in
     ''' place, and txSub writes it back whole.
     ''' </summary>
-    Dim DataRecivedLPSString(150) As Byte
+    Dim DataReceivedLPS(150) As Byte
     Dim EnableCounter As Byte
     Dim MinLimit As Integer
     ''' <summary>
@@ -54,26 +54,26 @@ Public Class frmMain
     End Sub
 
     Sub rxSub()
-        Dim DataRecivedLoadAsSorted(150) As Byte
-        Dim DataAviable As Integer
-        Dim DataValidate, i As Integer
+        Dim ReceiveBuffer(150) As Byte
+        Dim BytesAvailable As Integer
+        Dim BytesRead, i As Integer
         Dim strCulture As String
 
         If SerialPort.BytesToRead > 0 Then
-            DataAviable = SerialPort.BytesToRead
+            BytesAvailable = SerialPort.BytesToRead
         Else
             Exit Sub
         End If
 
         ' Read takes only what is already buffered; the one-second TimerRXTX delay is the only
         ' time the block has to arrive.
-        DataValidate = SerialPort.Read(DataRecivedLoadAsSorted, 0, DataAviable)
+        BytesRead = SerialPort.Read(ReceiveBuffer, 0, BytesAvailable)
 
         ' Only a single read of exactly 125 bytes is accepted. Anything else is dropped and the
         ' port closed, so the user must connect again.
-        If DataValidate = 125 Then
-            For i = 0 To DataValidate
-                DataRecivedLPSString(i) = DataRecivedLoadAsSorted(i)
+        If BytesRead = 125 Then
+            For i = 0 To BytesRead
+                DataReceivedLPS(i) = ReceiveBuffer(i)
             Next
             SerialPort.Close()
             rxData()
@@ -102,23 +102,23 @@ Public Class frmMain
         Dim strValue, lowSpeedFae20 As String
 
         'Activation SpeedLimitOne, bit 4 i Byte 34
-        strValue = DataRecivedLPSString(34)
+        strValue = DataReceivedLPS(34)
         ' Example: byte 34 = &H5A gives (&H5A And &H10) >> 4 = 1.
-        lowSpeedFae20 = (DataRecivedLPSString(34) And &H10) >> 4
+        lowSpeedFae20 = (DataReceivedLPS(34) And &H10) >> 4
 
         If (lowSpeedFae20 = 0 And chkActivateOne.Checked) Or (lowSpeedFae20 = 1 And chkActivateOne.Checked = False) Then
             'Bit 4 i byte 34
-            DataRecivedLPSString(34) = (strValue Xor &H10)
+            DataReceivedLPS(34) = (strValue Xor &H10)
         End If
 
         If chkPCBVersion.Checked Then
             'Activation SpeedLimitTwo, bit 6 i Byte 88
-            strValue = DataRecivedLPSString(88)
-            lowSpeedFae20 = (DataRecivedLPSString(88) And &H40) >> 6
+            strValue = DataReceivedLPS(88)
+            lowSpeedFae20 = (DataReceivedLPS(88) And &H40) >> 6
 
             If (lowSpeedFae20 = 0 And chkActivateTwo.Checked) Or (lowSpeedFae20 = 1 And chkActivateTwo.Checked = False) Then
                 'Bit 6 i byte 88
-                DataRecivedLPSString(88) = (strValue Xor &H40)
+                DataReceivedLPS(88) = (strValue Xor &H40)
             End If
         End If
 
@@ -133,7 +133,7 @@ Public Class frmMain
             End If
             Exit Sub
         End Try
-        SerialPort.Write(DataRecivedLPSString, 0, DataRecivedLPSString.Length)
+        SerialPort.Write(DataReceivedLPS, 0, DataReceivedLPS.Length)
         ' The port is closed by TimerClose only once BytesToWrite is 0, so bytes still in the
         ' output buffer are not cut off.
         TimerClose.Enabled = True
@@ -147,20 +147,20 @@ Public Class frmMain
         Dim CANSpeedLimitOne, CANSpeedLimitTwo As String
         Dim CANOEMCode As String
 
-        CANLSOffsetTypeOne = DataRecivedLPSString(0).ToString("x2")
-        CANUnitSpeedLimit = DataRecivedLPSString(1).ToString("x2")
-        CANUnitIDSWVer = DataRecivedLPSString(19)
-        CANUnitPartNumberOne = DataRecivedLPSString(29).ToString("x1")
-        CANUnitPartNumberTwo = DataRecivedLPSString(30).ToString("x1")
-        CANUnitPartNumberThree = DataRecivedLPSString(31).ToString("x1")
-        CANUnitPartnumber = DataRecivedLPSString(63).ToString("x1")
-        CANOEMCode = DataRecivedLPSString(95)
-        CANSpeedLimitOne = DataRecivedLPSString(32).ToString("x2")
-        CANSpeedLimitTwo = DataRecivedLPSString(33).ToString("x2")
-        CANspeedlimitActivationOne = DataRecivedLPSString(34)
-        CANspeedlimitActivationTwo = DataRecivedLPSString(88)
-        CANUnitPCBVersion = DataRecivedLPSString(110).ToString("x2")
-        CANLSOffsetTypeTwo = DataRecivedLPSString(111).ToString("x2")
+        CANLSOffsetTypeOne = DataReceivedLPS(0).ToString("x2")
+        CANUnitSpeedLimit = DataReceivedLPS(1).ToString("x2")
+        CANUnitIDSWVer = DataReceivedLPS(19)
+        CANUnitPartNumberOne = DataReceivedLPS(29).ToString("x1")
+        CANUnitPartNumberTwo = DataReceivedLPS(30).ToString("x1")
+        CANUnitPartNumberThree = DataReceivedLPS(31).ToString("x1")
+        CANUnitPartnumber = DataReceivedLPS(63).ToString("x1")
+        CANOEMCode = DataReceivedLPS(95)
+        CANSpeedLimitOne = DataReceivedLPS(32).ToString("x2")
+        CANSpeedLimitTwo = DataReceivedLPS(33).ToString("x2")
+        CANspeedlimitActivationOne = DataReceivedLPS(34)
+        CANspeedlimitActivationTwo = DataReceivedLPS(88)
+        CANUnitPCBVersion = DataReceivedLPS(110).ToString("x2")
+        CANLSOffsetTypeTwo = DataReceivedLPS(111).ToString("x2")
 
         'Calculate and represent speedlimit
         'Activation SpeedLimitOne, bit 4 i Byte 34
@@ -760,13 +760,13 @@ Public Class frmMain
         ' range check.
         If (txtSpeedLimitOne.Text = "") Or (txtSpeedLimitOne.Text = "0") Then
             chkActivateTwo.Checked = False
-            DataRecivedLPSString(32) = "0"
-            DataRecivedLPSString(33) = "0"
+            DataReceivedLPS(32) = "0"
+            DataReceivedLPS(33) = "0"
             Exit Sub
         Else
             If (txtSpeedLimitTwo.Text = "") Or (txtSpeedLimitTwo.Text = "0") Then
-                DataRecivedLPSString(110) = "0"
-                DataRecivedLPSString(111) = "0"
+                DataReceivedLPS(110) = "0"
+                DataReceivedLPS(111) = "0"
                 ' A zero limit two clears bytes 110 and 111 and stops here; validating limit one
                 ' goes on.
                 If (sender Is txtSpeedLimitTwo) Then
@@ -777,8 +777,8 @@ Public Class frmMain
 
         ' The names are swapped against rxData, but the word is still byte 1 then byte 0, the same
         ' one rxData divides.
-        CANLSOffsetTypeOne = DataRecivedLPSString(1).ToString("x2")
-        CANUnitSpeedLimit = DataRecivedLPSString(0).ToString("x2")
+        CANLSOffsetTypeOne = DataReceivedLPS(1).ToString("x2")
+        CANUnitSpeedLimit = DataReceivedLPS(0).ToString("x2")
 
         If chkUnits.Checked = True Then
             ' Mph is turned back into km/h. Assigning to an Integer rounds, so 62 mph gives 99.758
@@ -794,13 +794,13 @@ Public Class frmMain
         ' "1388", so the high byte is &H13 and the low byte is &H88.
         ValSpeedLimitHex = ValSpeedLimit.ToString("x4")
         If sender Is txtSpeedLimitOne Then
-            DataRecivedLPSString(33) = CInt("&H" & ValSpeedLimitHex.Substring(0, 2))
-            DataRecivedLPSString(32) = CInt("&H" & ValSpeedLimitHex.Substring(2, 2))
+            DataReceivedLPS(33) = CInt("&H" & ValSpeedLimitHex.Substring(0, 2))
+            DataReceivedLPS(32) = CInt("&H" & ValSpeedLimitHex.Substring(2, 2))
         End If
 
         If sender Is txtSpeedLimitTwo Then
-            DataRecivedLPSString(111) = CInt("&H" & ValSpeedLimitHex.Substring(0, 2))
-            DataRecivedLPSString(110) = CInt("&H" & ValSpeedLimitHex.Substring(2, 2))
+            DataReceivedLPS(111) = CInt("&H" & ValSpeedLimitHex.Substring(0, 2))
+            DataReceivedLPS(110) = CInt("&H" & ValSpeedLimitHex.Substring(2, 2))
         End If
 
         CheckLimitOnExit(sender)
@@ -866,7 +866,7 @@ Public Class frmMain
         Dim CalcString As String = ""
         Dim ActualMinimumSpeed As Integer
 
-        CalcString = DataRecivedLPSString(1).ToString("x2") & DataRecivedLPSString(0).ToString("x2")
+        CalcString = DataReceivedLPS(1).ToString("x2") & DataReceivedLPS(0).ToString("x2")
         ' A zero word, as before any read, gives 0 instead of dividing by zero.
         If CalcString = "0000" Then Exit Function
         ' With word 10000, 65535 / 10000 = 6.55, which the Integer assignment rounds to 7.
@@ -987,8 +987,8 @@ Public Class frmMain
     ''' is all zero, so Send stays off.
     ''' </summary>
     Function allowProgramming() As Boolean
-        If (DataRecivedLPSString(0) = 255 And DataRecivedLPSString(1) = 255 And DataRecivedLPSString(2) = 255 And DataRecivedLPSString(3) = 255 And DataRecivedLPSString(4) = 255) Or _
-           (DataRecivedLPSString(0) = 0 And DataRecivedLPSString(1) = 0 And DataRecivedLPSString(2) = 0 And DataRecivedLPSString(3) = 0 And DataRecivedLPSString(4) = 0) Then
+        If (DataReceivedLPS(0) = 255 And DataReceivedLPS(1) = 255 And DataReceivedLPS(2) = 255 And DataReceivedLPS(3) = 255 And DataReceivedLPS(4) = 255) Or _
+           (DataReceivedLPS(0) = 0 And DataReceivedLPS(1) = 0 And DataReceivedLPS(2) = 0 And DataReceivedLPS(3) = 0 And DataReceivedLPS(4) = 0) Then
 
             allowProgramming = False
         Else
