@@ -140,27 +140,27 @@ Public Class frmMain
     End Sub
 
     Sub rxData()
-        Dim CANUnitSpeedLimit, CANUnitPartnumber, CANUnitPCBVersion As String
-        Dim CANLSOffsetTypeOne, CANLSOffsetTypeTwo, CANUnitIDSWVer As String
+        Dim CANWordHigh, CANUnitPartNumberFour, CANDivisorTwoLow As String
+        Dim CANWordLow, CANDivisorTwoHigh, CANUnitIDSWVer As String
         Dim CANUnitPartNumberOne, CANUnitPartNumberTwo, CANUnitPartNumberThree As String
         Dim CANspeedlimitActivationOne, CANspeedlimitActivationTwo As String
-        Dim CANSpeedLimitOne, CANSpeedLimitTwo As String
+        Dim CANDivisorOneLow, CANDivisorOneHigh As String
         Dim CANOEMCode As String
 
-        CANLSOffsetTypeOne = DataReceivedLPS(0).ToString("x2")
-        CANUnitSpeedLimit = DataReceivedLPS(1).ToString("x2")
+        CANWordLow = DataReceivedLPS(0).ToString("x2")
+        CANWordHigh = DataReceivedLPS(1).ToString("x2")
         CANUnitIDSWVer = DataReceivedLPS(19)
         CANUnitPartNumberOne = DataReceivedLPS(29).ToString("x1")
         CANUnitPartNumberTwo = DataReceivedLPS(30).ToString("x1")
         CANUnitPartNumberThree = DataReceivedLPS(31).ToString("x1")
-        CANUnitPartnumber = DataReceivedLPS(63).ToString("x1")
+        CANUnitPartNumberFour = DataReceivedLPS(63).ToString("x1")
         CANOEMCode = DataReceivedLPS(95)
-        CANSpeedLimitOne = DataReceivedLPS(32).ToString("x2")
-        CANSpeedLimitTwo = DataReceivedLPS(33).ToString("x2")
+        CANDivisorOneLow = DataReceivedLPS(32).ToString("x2")
+        CANDivisorOneHigh = DataReceivedLPS(33).ToString("x2")
         CANspeedlimitActivationOne = DataReceivedLPS(34)
         CANspeedlimitActivationTwo = DataReceivedLPS(88)
-        CANUnitPCBVersion = DataReceivedLPS(110).ToString("x2")
-        CANLSOffsetTypeTwo = DataReceivedLPS(111).ToString("x2")
+        CANDivisorTwoLow = DataReceivedLPS(110).ToString("x2")
+        CANDivisorTwoHigh = DataReceivedLPS(111).ToString("x2")
 
         'Calculate and represent speedlimit
         'Activation SpeedLimitOne, bit 4 i Byte 34
@@ -180,25 +180,25 @@ Public Class frmMain
         End If
 
         'Speedlimit Calculation
-        Dim CalcString1, CalcString2, CalcString3 As String
+        Dim WordHex, DivisorOneHex, DivisorTwoHex As String
         ' Both values are big-endian words built from two hex strings, high byte first. The limit
         ' is word / divisor * 50, cut to an integer: &H2710 (10000) / &H1388 (5000) * 50 = 100.
-        CalcString1 = CANUnitSpeedLimit & CANLSOffsetTypeOne
-        CalcString2 = CANSpeedLimitTwo & CANSpeedLimitOne
-        CalcString3 = CANLSOffsetTypeTwo & CANUnitPCBVersion
+        WordHex = CANWordHigh & CANWordLow
+        DivisorOneHex = CANDivisorOneHigh & CANDivisorOneLow
+        DivisorTwoHex = CANDivisorTwoHigh & CANDivisorTwoLow
 
         ' A zero divisor shows 0 instead of dividing by zero.
-        If CalcString2 = "0000" Then
+        If DivisorOneHex = "0000" Then
             txtSpeedLimitOne.Text = "0"
         Else
-            txtSpeedLimitOne.Text = Int(CInt("&H" & CalcString1) / CInt("&H" & CalcString2) * 50)
+            txtSpeedLimitOne.Text = Int(CInt("&H" & WordHex) / CInt("&H" & DivisorOneHex) * 50)
         End If
 
         If chkPCBVersion.Checked Then
-            If CalcString3 = "0000" Then
+            If DivisorTwoHex = "0000" Then
                 txtSpeedLimitTwo.Text = "0"
             Else
-                txtSpeedLimitTwo.Text = Int(CInt("&H" & CalcString1) / CInt("&H" & CalcString3) * 50)
+                txtSpeedLimitTwo.Text = Int(CInt("&H" & WordHex) / CInt("&H" & DivisorTwoHex) * 50)
             End If
         End If
 
@@ -218,7 +218,7 @@ Public Class frmMain
         Dim TempPartnumber As String
         ' "x1" gives one digit for bytes below &H10 and two otherwise, so the hex string has four
         ' to eight digits. Bytes 01, 02, 03, 04 give &H1234 = 4660.
-        TempPartnumber = CInt("&H" & CANUnitPartNumberOne & CANUnitPartNumberTwo & CANUnitPartNumberThree & CANUnitPartnumber)
+        TempPartnumber = CInt("&H" & CANUnitPartNumberOne & CANUnitPartNumberTwo & CANUnitPartNumberThree & CANUnitPartNumberFour)
 
 
         ' Pads short results to four digits, e.g. 7 becomes "0007"; longer results are left as
@@ -743,10 +743,10 @@ Public Class frmMain
     ''' &amp;H1388.
     ''' </summary>
     Private Sub txtSpeedLimitOne_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtSpeedLimitOne.Validating, txtSpeedLimitTwo.Validating
-        Dim CANLSOffsetTypeOne, CANUnitSpeedLimit As String
+        Dim CANWordHigh, CANWordLow As String
         Dim SpeedLimit As Integer
-        Dim ValSpeedLimit As Long
-        Dim ValSpeedLimitHex As String
+        Dim Divisor As Long
+        Dim DivisorHex As String
 
         If chkActivateOne.Checked = False Then
             txtSpeedLimitOne.Text = "0"
@@ -775,10 +775,9 @@ Public Class frmMain
             End If
         End If
 
-        ' The names are swapped against rxData, but the word is still byte 1 then byte 0, the same
-        ' one rxData divides.
-        CANLSOffsetTypeOne = DataReceivedLPS(1).ToString("x2")
-        CANUnitSpeedLimit = DataReceivedLPS(0).ToString("x2")
+        ' The word is byte 1 then byte 0, the same one rxData divides.
+        CANWordHigh = DataReceivedLPS(1).ToString("x2")
+        CANWordLow = DataReceivedLPS(0).ToString("x2")
 
         If chkUnits.Checked = True Then
             ' Mph is turned back into km/h. Assigning to an Integer rounds, so 62 mph gives 99.758
@@ -788,19 +787,19 @@ Public Class frmMain
             SpeedLimit = Val(sender.Text)
         End If
 
-        'Dev Speed Limit
-        ValSpeedLimit = Int(CInt("&H" & (CANLSOffsetTypeOne & CANUnitSpeedLimit)) / (SpeedLimit / 50))
+        'Divisor for the entered limit
+        Divisor = Int(CInt("&H" & (CANWordHigh & CANWordLow)) / (SpeedLimit / 50))
         ' "x4" pads to four hex digits, so the high byte is always Substring(0, 2). 5000 gives
         ' "1388", so the high byte is &H13 and the low byte is &H88.
-        ValSpeedLimitHex = ValSpeedLimit.ToString("x4")
+        DivisorHex = Divisor.ToString("x4")
         If sender Is txtSpeedLimitOne Then
-            DataReceivedLPS(33) = CInt("&H" & ValSpeedLimitHex.Substring(0, 2))
-            DataReceivedLPS(32) = CInt("&H" & ValSpeedLimitHex.Substring(2, 2))
+            DataReceivedLPS(33) = CInt("&H" & DivisorHex.Substring(0, 2))
+            DataReceivedLPS(32) = CInt("&H" & DivisorHex.Substring(2, 2))
         End If
 
         If sender Is txtSpeedLimitTwo Then
-            DataReceivedLPS(111) = CInt("&H" & ValSpeedLimitHex.Substring(0, 2))
-            DataReceivedLPS(110) = CInt("&H" & ValSpeedLimitHex.Substring(2, 2))
+            DataReceivedLPS(111) = CInt("&H" & DivisorHex.Substring(0, 2))
+            DataReceivedLPS(110) = CInt("&H" & DivisorHex.Substring(2, 2))
         End If
 
         CheckLimitOnExit(sender)
@@ -809,49 +808,49 @@ Public Class frmMain
 
     ''' <summary>
     ''' Sets or clears the ErrorProvider messages for both boxes, and checkForm later reads them
-    ''' back. Limit one must be at least Interval and not below limit two. Limit two may be 0, which
-    ''' is never flagged.
+    ''' back. Limit one must be at least MinimumLimit and not below limit two. Limit two may be 0,
+    ''' which is never flagged.
     ''' </summary>
     Sub CheckLimitOnExit(sender)
-        Dim Interval As Integer
-        Dim strStatus1, strStatus2, strCulture As String
+        Dim MinimumLimit As Integer
+        Dim strTooLow, strTooHigh, strCulture As String
 
-        strStatus1 = ""
-        strStatus2 = ""
+        strTooLow = ""
+        strTooHigh = ""
 
         If Me.Focused Then
             Exit Sub
         End If
 
-        Interval = minimumSpeedLimit()
+        MinimumLimit = minimumSpeedLimit()
 
 
         strCulture = Thread.CurrentThread.CurrentUICulture.Name
         If strCulture = "da-DK" Then
-            strStatus1 = "Den indtastede værdi er for lille"
+            strTooLow = "Den indtastede værdi er for lille"
         Else
-            strStatus1 = "The entered value er is too low"
+            strTooLow = "The entered value er is too low"
         End If
 
         If strCulture = "da-DK" Then
-            strStatus2 = "Den indtastede værdi er for stor"
+            strTooHigh = "Den indtastede værdi er for stor"
         Else
-            strStatus2 = "The entered value er is too high"
+            strTooHigh = "The entered value er is too high"
         End If
 
-        If (Val(txtSpeedLimitOne.Text) < Interval) Or (Val(txtSpeedLimitOne.Text) < Val(txtSpeedLimitTwo.Text)) Then
-            ErrorProvider1.SetError(txtSpeedLimitOne, strStatus1)
+        If (Val(txtSpeedLimitOne.Text) < MinimumLimit) Or (Val(txtSpeedLimitOne.Text) < Val(txtSpeedLimitTwo.Text)) Then
+            ErrorProvider1.SetError(txtSpeedLimitOne, strTooLow)
         Else
             ErrorProvider1.SetError(txtSpeedLimitOne, "")
         End If
 
-        If ((Val(txtSpeedLimitTwo.Text) < Interval) Or (Val(txtSpeedLimitTwo.Text) > (Val(txtSpeedLimitOne.Text))) Or (txtSpeedLimitTwo.Text = "")) And (Not txtSpeedLimitTwo.Text = "0") Then
+        If ((Val(txtSpeedLimitTwo.Text) < MinimumLimit) Or (Val(txtSpeedLimitTwo.Text) > (Val(txtSpeedLimitOne.Text))) Or (txtSpeedLimitTwo.Text = "")) And (Not txtSpeedLimitTwo.Text = "0") Then
             ' A limit two above limit one gets the "too high" text; every other failure gets "too
             ' low".
             If Val(txtSpeedLimitTwo.Text) > Val(txtSpeedLimitOne.Text) Then
-                ErrorProvider1.SetError(txtSpeedLimitTwo, strStatus2)
+                ErrorProvider1.SetError(txtSpeedLimitTwo, strTooHigh)
             Else
-                ErrorProvider1.SetError(txtSpeedLimitTwo, strStatus1)
+                ErrorProvider1.SetError(txtSpeedLimitTwo, strTooLow)
             End If
         Else
             ErrorProvider1.SetError(txtSpeedLimitTwo, "")
@@ -863,16 +862,16 @@ Public Class frmMain
     ''' The lowest limit the unit takes, from the word in bytes 1 and 0.
     ''' </summary>
     Function minimumSpeedLimit() As Integer
-        Dim CalcString As String = ""
-        Dim ActualMinimumSpeed As Integer
+        Dim WordHex As String = ""
+        Dim RangeRatio As Integer
 
-        CalcString = DataReceivedLPS(1).ToString("x2") & DataReceivedLPS(0).ToString("x2")
+        WordHex = DataReceivedLPS(1).ToString("x2") & DataReceivedLPS(0).ToString("x2")
         ' A zero word, as before any read, gives 0 instead of dividing by zero.
-        If CalcString = "0000" Then Exit Function
+        If WordHex = "0000" Then Exit Function
         ' With word 10000, 65535 / 10000 = 6.55, which the Integer assignment rounds to 7.
         ' The minimum is Int(50 / 7) + 3 = 10.
-        ActualMinimumSpeed = 65535 / CInt("&H" & CalcString)
-        minimumSpeedLimit = Int(50 / ActualMinimumSpeed) + 3
+        RangeRatio = 65535 / CInt("&H" & WordHex)
+        minimumSpeedLimit = Int(50 / RangeRatio) + 3
     End Function
 
     ''' <summary>
