@@ -99,14 +99,14 @@ Public Class frmMain
     ''' back.
     ''' </summary>
     Sub txSub()
-        Dim strValue, lowSpeedFae20 As String
+        Dim strValue, ActivationBit As String
 
         'Activation SpeedLimitOne, bit 4 i Byte 34
         strValue = DataReceivedLPS(34)
         ' Example: byte 34 = &H5A gives (&H5A And &H10) >> 4 = 1.
-        lowSpeedFae20 = (DataReceivedLPS(34) And &H10) >> 4
+        ActivationBit = (DataReceivedLPS(34) And &H10) >> 4
 
-        If (lowSpeedFae20 = 0 And chkActivateOne.Checked) Or (lowSpeedFae20 = 1 And chkActivateOne.Checked = False) Then
+        If (ActivationBit = 0 And chkActivateOne.Checked) Or (ActivationBit = 1 And chkActivateOne.Checked = False) Then
             'Bit 4 i byte 34
             DataReceivedLPS(34) = (strValue Xor &H10)
         End If
@@ -114,9 +114,9 @@ Public Class frmMain
         If chkPCBVersion.Checked Then
             'Activation SpeedLimitTwo, bit 6 i Byte 88
             strValue = DataReceivedLPS(88)
-            lowSpeedFae20 = (DataReceivedLPS(88) And &H40) >> 6
+            ActivationBit = (DataReceivedLPS(88) And &H40) >> 6
 
-            If (lowSpeedFae20 = 0 And chkActivateTwo.Checked) Or (lowSpeedFae20 = 1 And chkActivateTwo.Checked = False) Then
+            If (ActivationBit = 0 And chkActivateTwo.Checked) Or (ActivationBit = 1 And chkActivateTwo.Checked = False) Then
                 'Bit 6 i byte 88
                 DataReceivedLPS(88) = (strValue Xor &H40)
             End If
