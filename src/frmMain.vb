@@ -268,7 +268,7 @@ Public Class frmMain
     ''' after a warning when none is found.
     ''' </summary>
     Private Sub openComPort()
-        Dim ComDetect, ComPort, Settings, CallRegKey As String
+        Dim ComDetect, ComPort, Settings As String
         Dim RegKey As Microsoft.Win32.RegistryKey
 
         ComDetect = ComPortToolStripComboBox.SelectedItem
@@ -277,7 +277,6 @@ Public Class frmMain
         RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\LP\ECSLII", False)
 
         Settings = RegKey.GetValue("Settings")
-        CallRegKey = Settings
 
         ComPort = ""
         If AutomaticComPortDetectionToolStripMenuItem.CheckState = CheckState.Checked Then
@@ -306,7 +305,7 @@ Public Class frmMain
         End If
 
         Try
-            SerialPort.BaudRate = (CallRegKey)
+            SerialPort.BaudRate = Settings
             SerialPort.PortName = ComPort
             SerialPort.Open()
             SerialPort.WriteLine("UNGO")
@@ -397,8 +396,6 @@ Public Class frmMain
     Sub getComPorts()
         Dim x As Integer
         Dim RegKey As Microsoft.Win32.RegistryKey
-        Dim stringValue As String
-        Dim namepropertyvalue As String
 
         ComPortToolStripComboBox.Items.Clear()
 
@@ -408,7 +405,6 @@ Public Class frmMain
                 Dim searcher As New ManagementObjectSearcher("SELECT * FROM Win32_PnPEntity")
 
                 For Each queryObj As ManagementObject In searcher.Get()
-                    namepropertyvalue = queryObj("Name")
                     Try
                         ' A device without a Name throws here and is skipped by the empty Catch.
                         If queryObj("Name").Contains("COM") Then
@@ -439,7 +435,6 @@ Public Class frmMain
                 MsgBox("An error occurred while querying for WMI data: " & e.Message, MsgBoxStyle.Critical, "Error")
             End Try
 
-            x = 0
             For x = 0 To ComPortToolStripComboBox.Items.Count - 1
                 If ComPortToolStripComboBox.Items(x).contains("USB") Then
                     ComPortToolStripComboBox.SelectedItem = ComPortToolStripComboBox.Items(x)
@@ -465,8 +460,7 @@ Public Class frmMain
             RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\LP\ECSLII", False)
 
             For Each sp As String In System.IO.Ports.SerialPort.GetPortNames()
-                stringValue = sp
-                ComPortToolStripComboBox.Items.Add(stringValue)
+                ComPortToolStripComboBox.Items.Add(sp)
             Next
             ComPortToolStripComboBox.SelectedItem = RegKey.GetValue("Com")
             If ComPortToolStripComboBox.Items.Count > 0 AndAlso ComPortToolStripComboBox.SelectedItem = ("") Then
