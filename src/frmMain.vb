@@ -13,7 +13,7 @@ Public Class frmMain
     ''' place, and txSub writes it back whole.
     ''' </summary>
     Dim DataReceivedLPS(150) As Byte
-    Dim EnableCounter As Byte
+    Dim ReplyPollCount As Byte
     Dim MinLimit As Integer
     ''' <summary>
     ''' Culture name set at load, which the System menu item restores.
@@ -50,7 +50,7 @@ Public Class frmMain
         lblSoftwareVersionResult.Text = ""
         lblMinSpeedLimit.Text = ""
         ToolStripProgressBar.Value = 0
-        EnableCounter = 0
+        ReplyPollCount = 0
     End Sub
 
     Sub rxSub()
@@ -337,14 +337,14 @@ Public Class frmMain
     ''' </summary>
     Private Sub TimerRX_Tick(sender As System.Object, e As System.EventArgs) Handles TimerRX.Tick
         Dim RegKey As Microsoft.Win32.RegistryKey
-        Dim strRX, strCulture As String
+        Dim strBaudRate, strCulture As String
         Dim ReadData As String
 
 
         RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\LP\ECSLII", True)
 
-        EnableCounter += 1
-        If EnableCounter = 5 Then
+        ReplyPollCount += 1
+        If ReplyPollCount = 5 Then
             TimerRX.Enabled = False
             strCulture = Thread.CurrentThread.CurrentUICulture.Name
             If strCulture = "da" Then
@@ -354,7 +354,7 @@ Public Class frmMain
             Else
                 MsgBox("Can not establish connection to the unit. Please check the connection to the unit and Software version 7.6 or higher.", MsgBoxStyle.Exclamation, "Warning")
             End If
-            EnableCounter = 0
+            ReplyPollCount = 0
             ToolStripProgressBar.Value = 0
             ToolStripProgressBar.Visible = False
             SerialPort.Close()
@@ -364,12 +364,12 @@ Public Class frmMain
             If SerialPort.BytesToRead > 0 Then ReadData = SerialPort.ReadExisting
 
             If ReadData = "lppp" Then
-                strRX = SerialPort.BaudRate
+                strBaudRate = SerialPort.BaudRate
                 ' The baud rate that got a reply is stored, so the next connection and
                 ' getDefaultSettings use it.
-                RegKey.SetValue("Settings", strRX)
+                RegKey.SetValue("Settings", strBaudRate)
                 TimerRX.Enabled = False
-                EnableCounter = 0
+                ReplyPollCount = 0
                 SerialPort.WriteLine("RX")
                 ToolStripProgressBar.Value = 66
                 TimerRXTX.Enabled = True
@@ -476,13 +476,13 @@ Public Class frmMain
     ''' single missing values.
     ''' </summary>
     Sub initReg()
-        Dim CurrentUserSwKey As String
+        Dim ProbeValue As String
         Dim RegKey As Microsoft.Win32.RegistryKey
 
         RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\LP", False)
 
         Try
-            CurrentUserSwKey = RegKey.GetValue("Dummy", Nothing)
+            ProbeValue = RegKey.GetValue("Dummy", Nothing)
 
         Catch e As Exception
             RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software", True)
@@ -493,7 +493,7 @@ Public Class frmMain
 
         RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\LP\ECSLII", True)
         Try
-            CurrentUserSwKey = RegKey.GetValue("Company", "Nordvik / Halberg A/S")
+            ProbeValue = RegKey.GetValue("Company", "Nordvik / Halberg A/S")
 
         Catch e As Exception
             RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\LP", True)
@@ -682,7 +682,7 @@ Public Class frmMain
 
     Private Sub setLanguageCheck()
         Dim RegKey As Microsoft.Win32.RegistryKey
-        Dim strSysLanguage As String
+        Dim strCulture As String
 
         RegKey = My.Computer.Registry.CurrentUser.OpenSubKey("Software\LP\ECSLII", True)
 
@@ -694,16 +694,16 @@ Public Class frmMain
             Exit Sub
         End If
 
-        strSysLanguage = Thread.CurrentThread.CurrentUICulture.Name
+        strCulture = Thread.CurrentThread.CurrentUICulture.Name
 
-        If strSysLanguage = "en-US" Then
+        If strCulture = "en-US" Then
             EnglishToolStripMenuItem.Checked = True
             DanishToolStripMenuItem.Checked = False
             SystemToolStripMenuItem.Checked = False
             RegKey.SetValue("Language", "English")
         End If
 
-        If strSysLanguage = "da-DK" Or strSysLanguage = "da" Then
+        If strCulture = "da-DK" Or strCulture = "da" Then
             EnglishToolStripMenuItem.Checked = False
             DanishToolStripMenuItem.Checked = True
             SystemToolStripMenuItem.Checked = False
